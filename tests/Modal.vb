@@ -1,7 +1,5 @@
 Imports System.Linq
 
-<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
-
 ''' <summary>
 ''' Answers the windows that the code under test opens, from a WinForms timer that runs inside
 ''' their modal loops.
@@ -14,12 +12,21 @@ Friend Module Modal
     ''' </summary>
     Public Sub Answering(ByVal answer As Action(Of Form), ByVal action As Action)
         Dim seen As New List(Of Form)
+        Dim failure As Exception = Nothing
         Dim t As New Timer With {.Interval = 20}
         AddHandler t.Tick, Sub()
                                For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray
                                    If f.Visible AndAlso Not seen.Contains(f) Then
                                        seen.Add(f)
-                                       f.BeginInvoke(Sub() answer(f))
+                                       f.BeginInvoke(Sub()
+                                                         Try
+                                                             answer(f)
+                                                         Catch ex As Exception
+                                                             ' Closing the window ends its modal loop: the test fails, not hangs.
+                                                             failure = ex
+                                                             f.Close()
+                                                         End Try
+                                                     End Sub)
                                    End If
                                Next
                            End Sub
@@ -29,6 +36,7 @@ Friend Module Modal
         Finally
             t.Dispose()
         End Try
+        If failure IsNot Nothing Then Throw New InvalidOperationException("A window was not answered.", failure)
     End Sub
 
     ''' <summary>

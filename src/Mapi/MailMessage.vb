@@ -17,7 +17,7 @@ Namespace Mapi
 
         Private sessID As IntPtr
 
-        Private Declare Function MAPILogon Lib "MAPI32.DLL" (ByVal UIParam As IntPtr, ByVal User As String, ByVal Password As String, ByVal Flags As Integer, ByVal Reserved As Integer, ByRef Session As IntPtr) As Integer
+        Private Declare Function MAPILogon Lib "MAPI32.DLL" (ByVal UIParam As IntPtr, <MarshalAs(UnmanagedType.LPStr)> ByVal User As String, <MarshalAs(UnmanagedType.LPStr)> ByVal Password As String, ByVal Flags As Integer, ByVal Reserved As Integer, ByRef Session As IntPtr) As Integer
         Private Declare Function MAPILogoff Lib "MAPI32.DLL" (ByVal Session As IntPtr, ByVal UIParam As IntPtr, ByVal Flags As Integer, ByVal Reserved As Integer) As Integer
         Private Declare Function MAPISendMail Lib "MAPI32.DLL" (ByVal Session As IntPtr, ByVal hwnd As IntPtr, ByVal Message As MapiMessage, ByVal Flags As Integer, ByVal Reserved As Integer) As MapiErrorsEnum
 
@@ -110,7 +110,7 @@ Namespace Mapi
             ' bytes.
             ptr = Marshal.AllocHGlobal(coll.Count * elementSize)
 
-            Dim thePtr As Integer = ptr.ToInt32
+            Dim thePtr As Long = ptr.ToInt64
             For Each a As EMailAddress In coll
                 Marshal.StructureToPtr(a, New IntPtr(thePtr), False)
                 thePtr += elementSize
@@ -132,7 +132,7 @@ Namespace Mapi
             elementSize = Marshal.SizeOf(GetType(Attachment))
             ptr = Marshal.AllocHGlobal(coll.Count * elementSize)
 
-            Dim thePtr As Integer = ptr.ToInt32
+            Dim thePtr As Long = ptr.ToInt64
             Dim ii As Integer = 0
 
             For Each a As Attachment In coll
