@@ -11,8 +11,12 @@ Public Class Errors
         Dim settings As New SolutionSettingsManager("SolutionBackup")
         Dim F As New frmRuntimeError
         F.ErrorMessage = ex.ToString
-        ' Loaded on Load, after the form has centered itself, so the first showing stays centered.
-        AddHandler F.Load, Sub() settings.LoadFormLocationSize(F)
+        ' Loaded once the form has scaled itself. Until a place has been saved the designer's
+        ' (0, 0) stays, and the dialog is centered.
+        AddHandler F.Load, Sub()
+                               settings.LoadFormLocationSize(F)
+                               If F.Location <> Point.Empty Then F.StartPosition = FormStartPosition.Manual
+                           End Sub
         F.ShowDialog()
         settings.SaveFormLocationSize(F)
         F.Dispose()

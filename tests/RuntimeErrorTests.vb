@@ -93,4 +93,19 @@ Public Class RuntimeErrorTests
         Assert.Single(captions)
     End Sub
 
+    <Fact>
+    Public Sub ErrorMessage_ShowsTheDialogInTheSizeAndPlaceItWasLeftIn()
+        Dim shown As Rectangle
+        Answering(Sub(f)
+                      f.SetBounds(30, 40, 600, 300)
+                      Click(f, "cmdChiudi")
+                  End Sub, Sub() Errors.ErrorMessage(New Exception("first")))
+        Answering(Sub(f)
+                      shown = f.Bounds
+                      Click(f, "cmdChiudi")
+                  End Sub, Sub() Errors.ErrorMessage(New Exception("second")))
+
+        Assert.Equal(New Rectangle(30, 40, 600, 300), shown)
+    End Sub
+
 End Class
