@@ -1,6 +1,5 @@
 Imports System.Linq
 Imports System.Text.RegularExpressions
-Imports ICSharpCode.SharpZipLib.Zip
 Imports SolutionBackup
 
 ''' <summary>
@@ -81,9 +80,7 @@ Public Class ConnectTests
         Dim captions As List(Of String) = Backup(sln, Path.Combine(outFolder, "Sol.zip"), False, defaultName)
 
         Assert.Matches("^Sol_\d{8}_\d{4}\.zip$", defaultName)
-        Dim zip As New ZipFile(Path.Combine(outFolder, "Sol.zip"))
-        Dim names As String() = zip.Cast(Of ZipEntry).Select(Function(e) e.Name.Replace("\", "/")).OrderBy(Function(n) n, StringComparer.Ordinal).ToArray
-        zip.Close()
+        Dim names As String() = ZipBackupTests.ReadArchive(Path.Combine(outFolder, "Sol.zip")).Keys.Select(Function(n) n.Replace("\", "/")).OrderBy(Function(n) n, StringComparer.Ordinal).ToArray
         Assert.Equal({"A/A.vbproj", "A/A.vbproj.user", "A/Form1.Designer.vb", "A/Form1.vb", "A/Notes.txt", "Sol.sln", "Sol.suo"}, names)
         Assert.Equal(outFolder, New SolutionSettingsManager("SolutionBackup").ArchivePath)
         ' Project B, outside the solution folder, is left out with a warning.

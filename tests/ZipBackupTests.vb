@@ -3,7 +3,7 @@ Imports SolutionBackup
 
 Public Class ZipBackupTests
 
-    Private Shared Function ReadArchive(ByVal zipName As String) As Dictionary(Of String, String)
+    Friend Shared Function ReadArchive(ByVal zipName As String) As Dictionary(Of String, String)
         Dim entries As New Dictionary(Of String, String)
         Dim zip As New ZipFile(zipName)
         For Each entry As ZipEntry In zip
