@@ -94,6 +94,34 @@ Public Class RuntimeErrorTests
     End Sub
 
     <Fact>
+    Public Sub CreateEMailMessage_SendsAttachmentsAndReportsAMessageItCannotBuild()
+        Dim outbox As String = Path.Combine(TempFolder(), "outbox.txt")
+        Environment.SetEnvironmentVariable("MAPI_OUTBOX", outbox)
+        Dim withFile As New Mapi.MailMessage
+        DirectCast(withFile.attachments, IList).Add(New Mapi.Attachment With {.pathName = "/tmp/report.txt"})
+        Dim withoutBody As New Mapi.MailMessage With {.body = Nothing}
+        Dim sent, failed As Mapi.MapiErrorsEnum
+        Dim captions As New List(Of String)
+        Try
+            Answering(Sub(f)
+                          captions.Add(f.Text)
+                          Click(f, "OK")
+                      End Sub,
+                      Sub()
+                          sent = withFile.CreateEMailMessage()
+                          failed = withoutBody.CreateEMailMessage()
+                      End Sub)
+        Finally
+            Environment.SetEnvironmentVariable("MAPI_OUTBOX", Nothing)
+        End Try
+
+        Assert.Equal(Mapi.MapiErrorsEnum.SUCCESS_SUCCESS, sent)
+        Assert.Equal(Mapi.MapiErrorsEnum.MAPI_E_FAILURE, failed)
+        Assert.EndsWith(vbLf & "/tmp/report.txt" & vbLf, File.ReadAllText(outbox))
+        Assert.Single(captions)
+    End Sub
+
+    <Fact>
     Public Sub ErrorMessage_ShowsTheDialogInTheSizeAndPlaceItWasLeftIn()
         Dim shown As Rectangle
         Answering(Sub(f)

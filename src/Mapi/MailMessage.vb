@@ -59,6 +59,7 @@ Namespace Mapi
 
             Catch ex As Exception
                 MsgBox("Error during create message: " & vbCrLf & ex.Message)
+                Return MapiErrorsEnum.MAPI_E_FAILURE
 
             Finally
 
