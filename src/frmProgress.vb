@@ -56,8 +56,9 @@ Public Class frmProgress
     End Sub
 
     Public Sub OnCompressionProgress(ByVal sender As Object, ByVal e As ZipBackup.CompressionProgressEventArgs) Handles compressionClass.CompressionProgress
-        ' Percentage of all bytes written so far, e.g. 150000 of 600000 bytes gives 25.
-        PB.Value = (e.BytesRead * 100 \ e.TotalBytes)
+        ' Percentage of all bytes written so far, e.g. 150000 of 600000 bytes gives 25; with no
+        ' bytes at all every file is already done.
+        PB.Value = If(e.TotalBytes = 0, 100, e.BytesRead * 100 \ e.TotalBytes)
         lblMessaggio.Text = e.Filename
         Application.DoEvents()
     End Sub

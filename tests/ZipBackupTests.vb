@@ -43,6 +43,21 @@ Public Class ZipBackupTests
     End Sub
 
     <Fact>
+    Public Sub CreateZipFile_WithTheProgressWindowAndOnlyEmptyFiles_StoresThem()
+        Dim dir As String = TempFolder()
+        File.WriteAllText(Path.Combine(dir, "empty.txt"), "")
+        Dim zipName As String = Path.Combine(TempFolder(), "out.zip")
+        Dim zip As New ZipBackup With {.ProgressBarVisible = True}
+        Dim ok As Boolean = False
+
+        Answering(Sub(f) If f.Name = "frmRuntimeError" Then Click(f, "cmdChiudi"),
+                  Sub() ok = zip.CreateZipFile(zipName, {Path.Combine(dir, "empty.txt")}, dir))
+
+        Assert.True(ok)
+        Assert.Equal("", ReadArchive(zipName)("empty.txt"))
+    End Sub
+
+    <Fact>
     Public Sub CreateZipFile_WithAMissingFile_ReportsTheErrorAndRemovesTheArchive()
         Dim dir As String = TempFolder()
         File.WriteAllText(Path.Combine(dir, "a.txt"), "first")
