@@ -32,6 +32,7 @@ Public Class ZipBackup
         bytesTotal = 0
         ' An existing file of this name is overwritten.
         Dim zFile As ZipOutputStream = New ZipOutputStream(File.Create(ZipFileName))
+        Dim fStream As FileStream = Nothing
         Try
             RaiseEvent CompressionStarted(Me, EventArgs.Empty)
             Dim f As FileInfo, fname As String
@@ -58,7 +59,7 @@ Public Class ZipBackup
                     zEntry = New ZipEntry(fname)
                 End If
 
-                Dim fStream As FileStream = File.OpenRead(fname)
+                fStream = File.OpenRead(fname)
 
                 Dim buffer(199999) As Byte
                 Dim byteCount As Long
@@ -100,9 +101,13 @@ Public Class ZipBackup
                 Return True
             End If
         Catch exception As Exception
-            ' Any failure shows the error, removes the partial archive and returns False.
+            ' Any failure closes the progress window and both files, shows the error, removes the
+            ' partial archive and returns False.
+            RaiseEvent CompressionCompleted(Me, EventArgs.Empty)
+            If fStream IsNot Nothing Then fStream.Close()
             Errors.ErrorMessage(exception)
             Try
+                zFile.Close()
                 File.Delete(ZipFileName)
             Catch
             End Try

@@ -77,4 +77,20 @@ Public Class ZipBackupTests
         Assert.Contains("missing.txt", report)
     End Sub
 
+    <Fact>
+    Public Sub CreateZipFile_FailingWhileTheProgressWindowShows_ClosesIt()
+        Dim source As String = Path.Combine(TempFolder(), "locked.txt")
+        File.WriteAllText(source, "data")
+        Dim zip As New ZipBackup With {.ProgressBarVisible = True}
+        Dim ok As Boolean = True
+
+        Using lock As New FileStream(source, FileMode.Open, FileAccess.Read, FileShare.None)
+            Answering(Sub(f) If f.Name = "frmRuntimeError" Then Click(f, "cmdChiudi"),
+                      Sub() ok = zip.CreateZipFile(Path.Combine(TempFolder(), "out.zip"), {source}, Path.GetDirectoryName(source)))
+        End Using
+
+        Assert.False(ok)
+        Assert.Null(Application.OpenForms("frmProgress"))
+    End Sub
+
 End Class
