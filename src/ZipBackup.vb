@@ -25,8 +25,9 @@ Public Class ZipBackup
     End Function
     Public Function CreateZipFile(ByVal ZipFileName As String, ByVal SourceFiles As String(), ByVal relativePath As String) As Boolean
         ' With a trailing separator, cutting prefixLen characters turns "C:\Sol\Proj\a.vb" under
-        ' "C:\Sol" into the entry name "Proj\a.vb".
-        If Not relativePath.EndsWith(Path.DirectorySeparatorChar) Then relativePath = relativePath & Path.DirectorySeparatorChar
+        ' "C:\Sol" into the entry name "Proj\a.vb". An empty path cuts nothing, so each file keeps
+        ' its full path.
+        If relativePath <> "" AndAlso Not relativePath.EndsWith(Path.DirectorySeparatorChar) Then relativePath = relativePath & Path.DirectorySeparatorChar
         Dim bytesRead, bytesTotal As Long
         bytesRead = 0
         bytesTotal = 0

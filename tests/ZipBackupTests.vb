@@ -31,7 +31,7 @@ Public Class ZipBackupTests
     End Sub
 
     <Fact>
-    Public Sub CreateZipFile_WithOneFile_StoresItUnderItsPathWithoutTheRoot()
+    Public Sub CreateZipFile_WithOneFile_StoresItUnderItsFullPath()
         Dim source As String = Path.Combine(TempFolder(), "single.txt")
         File.WriteAllText(source, "only")
         Dim zipName As String = Path.Combine(TempFolder(), "one.zip")
@@ -39,7 +39,7 @@ Public Class ZipBackupTests
         Assert.True(New ZipBackup().CreateZipFile(zipName, source))
 
         Dim entries As Dictionary(Of String, String) = ReadArchive(zipName)
-        Assert.Equal("only", Assert.Single(entries, Function(e) e.Key = source.Substring(1)).Value)
+        Assert.Equal("only", Assert.Single(entries, Function(e) e.Key = source).Value)
     End Sub
 
     <Fact>
