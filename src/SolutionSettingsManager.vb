@@ -79,14 +79,18 @@ Public Class SolutionSettingsManager
         If subKey.Length <> 0 Then
             ' CreateSubKey also creates the subkey when it is missing, so a plain read can add an
             ' empty key.
-            Return R.CreateSubKey(subKey).GetValue(name, defaultValue)
+            Using key As RegistryKey = R.CreateSubKey(subKey)
+                Return key.GetValue(name, defaultValue)
+            End Using
         Else
             Return R.GetValue(name, defaultValue)
         End If
     End Function
     Private Sub SaveRegistrySetting(ByVal name As String, ByVal value As Object, Optional ByVal subKey As String = "")
         If subKey.Length <> 0 Then
-            R.CreateSubKey(subKey).SetValue(name, value)
+            Using key As RegistryKey = R.CreateSubKey(subKey)
+                key.SetValue(name, value)
+            End Using
         Else
             R.SetValue(name, value)
         End If

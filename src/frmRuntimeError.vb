@@ -39,6 +39,7 @@ Friend NotInheritable Class frmRuntimeError
     Private Sub cmdPrint_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdPrint.Click
 
         PD.DocumentName = "Runtime Error"
+        RemoveHandler PD.PrintPage, AddressOf Me.pd_PrintPage
         AddHandler PD.PrintPage, AddressOf Me.pd_PrintPage
         PPW.Document.DocumentName = "Runtime Error"
         ' PPW.Document is PD, set in the designer, so these settings apply to the page being
