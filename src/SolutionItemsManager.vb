@@ -7,8 +7,6 @@ Imports System.Collections.Specialized
 ''' Collects the full paths of every file that belongs to the open solution, for archiving.
 ''' </summary>
 <CLSCompliant(False)> Public Class SolutionItemsManager
-    Private Shared dbgArray As ArrayList
-
     Public Shared Function GetActiveSolution() As Solution
         Return VS.Solution
     End Function
@@ -29,7 +27,6 @@ Imports System.Collections.Specialized
     Public Shared Function GetSolutionFiles() As String()
         Try
             Dim coll As ArrayList = New ArrayList
-            SolutionItemsManager.dbgArray = coll
             coll.Add(VS.Solution.FullName)
             ' The .suo file is taken from the solution folder under the solution's base name, and
             ' only if it exists.
@@ -49,7 +46,7 @@ Imports System.Collections.Specialized
         Try
             ' This list is built anew for each project, so a warning box appears once per
             ' discarded project.
-            Dim problematicated As StringCollection = New StringCollection
+            Dim discardedProjects As StringCollection = New StringCollection
             Dim projFullPath As String = SolutionItemsManager.GetActiveSolutionPath & "\" & project.UniqueName
             ' The miscellaneous-files pseudo project has no project file and is skipped.
             If SolutionItemsManager.IsSpecialProject(project.UniqueName) Then Exit Sub
@@ -59,7 +56,7 @@ Imports System.Collections.Specialized
                 ' GetFullPath resolves relative names against the current directory, which is set
                 ' to the solution folder so that the reported path is correct.
                 Environment.CurrentDirectory = SolutionItemsManager.GetActiveSolutionPath
-                problematicated.Add(project.Name & " --> (" & SO.Path.GetFullPath(project.UniqueName) & ")")
+                discardedProjects.Add(project.Name & " --> (" & SO.Path.GetFullPath(project.UniqueName) & ")")
             Else
                 If SO.File.Exists(projFullPath) Then
                     coll.Add(projFullPath)
@@ -71,15 +68,15 @@ Imports System.Collections.Specialized
                 End If
                 SolutionItemsManager._getProjectItems(project.ProjectItems, coll)
             End If
-            If problematicated.Count Then
+            If discardedProjects.Count Then
                 Dim msg As String = "WARNING:" & vbCrLf & "one or more projects are saved in a folder outside current solution folder or in a different drive." & vbCrLf & "SolutionBackup can't manage them (otherwise ZIP archive would be out of standard)." & vbCrLf & vbCrLf & "Solution folder:" & vbCrLf & SolutionItemsManager.GetActiveSolutionPath & vbCrLf & vbCrLf & "Discarded projects:" & vbCrLf
-                For Each item As String In problematicated
+                For Each item As String In discardedProjects
                     msg = msg & item & vbCrLf
                 Next item
                 MsgBox(msg, MsgBoxStyle.Exclamation, "Some projects cannot be managed")
             End If
-        Catch exception1 As Exception
-            Errors.ErrorMessage(exception1)
+        Catch ex As Exception
+            Errors.ErrorMessage(ex)
         End Try
     End Sub
 
@@ -108,8 +105,8 @@ Imports System.Collections.Specialized
                 ' Recursion reaches nested items such as folder contents and dependent files.
                 SolutionItemsManager._getProjectItems(item.ProjectItems, coll)
             Next item
-        Catch exception1 As Exception
-            Errors.ErrorMessage(exception1)
+        Catch ex As Exception
+            Errors.ErrorMessage(ex)
         End Try
     End Sub
 
