@@ -59,20 +59,14 @@ Friend NotInheritable Class frmRuntimeError
     ''' </summary>
     Private Sub pd_PrintPage(ByVal sender As Object, ByVal ev As System.Drawing.Printing.PrintPageEventArgs)
 
-        Dim numero As Integer
-        Dim linee As Single
-        Dim letti As Single = 0.0F
+        Dim margineSin As Single
         Dim margineSup As Single
-        Dim l As Single = 0.0F
 
-        numero = 0
-        linee = ev.MarginBounds.Left
+        margineSin = ev.MarginBounds.Left
         margineSup = ev.MarginBounds.Top
-        letti = ev.MarginBounds.Height / printFont.GetHeight(ev.Graphics)
         ' An empty report draws nothing but still gives one blank page.
         If (txtMessage.Text <> "") Then
-            l = margineSup
-            ev.Graphics.DrawString(txtMessage.Text, printFont, Brushes.Black, linee, l, New StringFormat)
+            ev.Graphics.DrawString(txtMessage.Text, printFont, Brushes.Black, margineSin, margineSup, New StringFormat)
         End If
         ev.HasMorePages = False
 
