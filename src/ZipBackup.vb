@@ -63,14 +63,14 @@ Public Class ZipBackup
                 fStream = File.OpenRead(fname)
 
                 Dim buffer(199999) As Byte
-                Dim byteCount As Long
+                Dim byteCount As Integer
 
                 crc.Reset()
                 zFile.PutNextEntry(zEntry)
                 Do While (fStream.Position < fStream.Length)
                     byteCount = fStream.Read(buffer, 0, buffer.Length)
-                    zFile.Write(buffer, 0, CInt(byteCount))
-                    crc.Update(buffer, 0, CInt(byteCount))
+                    zFile.Write(buffer, 0, byteCount)
+                    crc.Update(buffer, 0, byteCount)
                     bytesRead = bytesRead + byteCount
                 Loop
                 ' Raised once per file, after that file has been written completely.
