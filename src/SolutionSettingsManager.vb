@@ -66,11 +66,11 @@ Public Class SolutionSettingsManager
     End Function
     Private Sub SaveSolutionSetting(ByVal name As String, ByVal value As Object)
         name = Prefix & "." & name
-        Dim act As EnvDTE.Globals = VS.Solution.Globals
-        act.VariableValue(name) = value
+        Dim globals As EnvDTE.Globals = VS.Solution.Globals
+        globals.VariableValue(name) = value
         ' Without this flag the value lasts only for the session and is not saved with the
         ' solution.
-        act.VariablePersists(name) = True
+        globals.VariablePersists(name) = True
     End Sub
 #End Region
 
